@@ -1,0 +1,10 @@
+Public Class frmAbout2
+    ' バージョン情報
+
+    Private Sub frmAbout2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.Icon = frmMain.Icon
+        lblTitle.Text = My.Application.Info.Title
+        lblVersion.Text = "バージョン " & My.Application.Info.Version.ToString
+        lblCopyright.Text = My.Application.Info.Copyright
+    End Sub
+End Class

@@ -300,7 +300,7 @@ Public Class frmCalcMonth
                 Next
                 '列追加
                 .Columns.Add("column" & (intRowCnt + 2).ToString, "icd10")
-                .Columns(2 + intRowCnt).HeaderText = "icd101"
+                .Columns(2 + intRowCnt).HeaderText = "icd10"
                 .Columns(2 + intRowCnt).Width = 80
                 intRowCnt = intRowCnt + 1
                 '列追加

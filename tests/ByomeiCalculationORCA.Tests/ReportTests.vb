@@ -7,9 +7,7 @@ Public Class ReportTests
         ' 未コード化病名を 60 件足して、3月の結果を 63 行にする
         Prepare("INSERT INTO tbl_ptbyomei SELECT '0000999', '自由病名' || lpad(n::text, 3, '0'), '20260320', '2', '01' FROM generate_series(1, 60) AS n;")
         Dim frm As New frmCalcNoCode
-        frm.Show()
-        frm.txtDay1.Value = #3/1/2026#
-        frm.txtDay2.Value = #3/31/2026#
+        Set_Range(frm, #3/1/2026#, #3/31/2026#)
         Using dw As New DialogWatcher
             frm.cmdPrint.PerformClick()
             Assert.Equal({"検索を行って実行して下さい。"}, dw.Messages)

@@ -1,12 +1,5 @@
 ' 4 つの集計画面 (集計ボタン) と、その条件・空の結果・CSV 出力の決まり
 Public Class TallyTests
-    Private Shared Function Set_Range(ByVal frm As Form, ByVal dtFrom As Date, ByVal dtTo As Date) As Form
-        frm.Show()
-        CType(frm.Controls.Find("txtDay1", True)(0), DateTimePicker).Value = dtFrom
-        CType(frm.Controls.Find("txtDay2", True)(0), DateTimePicker).Value = dtTo
-        Return frm
-    End Function
-
     <Fact>
     Public Sub CodeTally_CountsPerDiseaseCode_SkipsAbolished_ListsDepartmentsAndICD10()
         Prepare()

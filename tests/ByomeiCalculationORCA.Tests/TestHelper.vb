@@ -67,6 +67,13 @@ Friend Module TestHelper
         If NpgsqlConn Is Nothing OrElse NpgsqlConn.State <> ConnectionState.Open Then Start_Main().Close()
     End Sub
 
+    ' 集計画面を開いて集計日の範囲を入れる
+    Friend Sub Set_Range(ByVal frm As Form, ByVal dtFrom As Date, ByVal dtTo As Date)
+        frm.Show()
+        CType(frm.Controls.Find("txtDay1", True)(0), DateTimePicker).Value = dtFrom
+        CType(frm.Controls.Find("txtDay2", True)(0), DateTimePicker).Value = dtTo
+    End Sub
+
     ' グリッドの各行を "|" でつないだ文字列にする
     Friend Function Grid_Rows(ByVal dgv As DataGridView) As List(Of String)
         Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(row) String.Join("|", row.Cells.Cast(Of DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))).ToList()

@@ -4,6 +4,8 @@ Imports VBReport.XlsReportCtrl
 
 Module basByomei_Calculation_ORCA
     Public strByomeiNoCode As String = "0000999"
+    Public strProgram1 As String = ""                   ' Option の Program1
+    Public strSleepTime As String = "10"                ' タイマーの時間
 
 	' 機　能 :ORCAの初期設定値を読込む
 	Public Function Get_Sys() As Integer
@@ -23,8 +25,11 @@ Module basByomei_Calculation_ORCA
 		sIniPath &= Byomei_Calculation_ORCA.basNetKyoutuu.Get_AppExeName2 & ".ini"
 
         iRet = Byomei_Calculation_ORCA.basNetKyoutuu.GetPrivateProfileString("Option", "Program1", "", tstr, tstr.Capacity, sIniPath)
+        strProgram1 = tstr.ToString
         'タイマーの時間
         iRet = Byomei_Calculation_ORCA.basNetKyoutuu.GetPrivateProfileString("Option", "SleepTime", "10", tstr, tstr.Capacity, sIniPath)
+        strSleepTime = tstr.ToString
+        Return 0
 
 	End Function
 

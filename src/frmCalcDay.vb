@@ -23,12 +23,13 @@ Public Class frmCalcDay
                             MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
-        ' If the user answers No, the existing file stays in place and the export still goes
-        ' ahead.
+        ' 削除しない場合は出力しない
         If System.IO.File.Exists(strSAVE_FILE) = True Then
             If MessageBox.Show("同一名のファイルがあります。削除後に実施しますか？", "削除確認", _
                 MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 System.IO.File.Delete(strSAVE_FILE)
+            Else
+                Exit Sub
             End If
         End If
 
@@ -138,10 +139,12 @@ Public Class frmCalcDay
 
             intRtn = Set_Data(strSQL)
         Catch ex As Exception
+            intRtn = -1
             Debug.Print(ex.Message)
         End Try
 
         Cursor.Current = Cursors.Default
+        If intRtn <> 0 Then MessageBox.Show("集計に失敗しました。", "エラー発生", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
     End Sub
 
@@ -181,6 +184,7 @@ Public Class frmCalcDay
             Cursor.Current = Cursors.WaitCursor
 
             intRtn = Execute_QueryNpgSQL(strWWSQL, 1)
+            If intRtn <> 0 Then Exit Try
 
             ' No rows is not an error: the grid keeps its headers and the function returns 0.
             If NpgsqlDataRdr Is Nothing OrElse NpgsqlDataRdr.HasRows = 0 Then
@@ -225,6 +229,7 @@ Public Class frmCalcDay
 SUB_EXIT:
             intRtn = 0
         Catch ex As Exception
+            dgvData.Visible = True
             intRtn = -1
             Debug.Print(ex.Message)
         End Try
@@ -310,7 +315,7 @@ SUB_EXIT:
     End Function
     Private Function Set_icd10() As Integer
         Dim strFILENAME As String = ""
-        Dim txtReader As Microsoft.VisualBasic.FileIO.TextFieldParser
+        Dim txtReader As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Dim strICD10 As String
         Dim strDATA() As String
 
@@ -332,6 +337,8 @@ SUB_EXIT:
 
         Catch ex As Exception
             Return 1
+        Finally
+            If txtReader IsNot Nothing Then txtReader.Close()
         End Try
 
         Return 0

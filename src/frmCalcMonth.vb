@@ -22,10 +22,11 @@ Public Class frmCalcMonth
             End If
             '存在すればファイル削除
             If System.IO.File.Exists(strFileName) Then
-                ' If the user declines, the existing file is not deleted and the export still
-                ' runs.
+                ' 削除しない場合は出力しない
                 If MessageBox.Show("同一名のファイルがあります。削除後に実施しますか？", "削除確認", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                     IO.File.Delete(strFileName)
+                Else
+                    Exit Sub
                 End If
             End If
             Cursor.Current = Cursors.WaitCursor
@@ -142,9 +143,11 @@ Public Class frmCalcMonth
             intRtn = Set_Data(strSQL1)
 
         Catch ex As Exception
+            intRtn = -1
             Debug.Print(ex.Message)
         End Try
         Cursor.Current = Cursors.Default
+        If intRtn <> 0 Then MessageBox.Show("集計に失敗しました。", "エラー発生", MessageBoxButtons.OK, MessageBoxIcon.Warning)
     End Sub
 
     'フォームロード
@@ -183,6 +186,7 @@ Public Class frmCalcMonth
             Cursor.Current = Cursors.WaitCursor
 
             intRtn = Execute_QueryNpgSQL(strWWSQL, 1)
+            If intRtn <> 0 Then Exit Try
 
             If NpgsqlDataRdr IsNot Nothing AndAlso NpgsqlDataRdr.HasRows Then
 
@@ -229,6 +233,7 @@ Public Class frmCalcMonth
             intRtn = 0
 
         Catch ex As Exception
+            Me.dgvData.Visible = True
             intRtn = -1
             Debug.Print(ex.Message)
         End Try
@@ -329,7 +334,7 @@ Public Class frmCalcMonth
         Dim data() As String
         Dim strWork As String = ""
 
-        Dim objReader As Microsoft.VisualBasic.FileIO.TextFieldParser
+        Dim objReader As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Dim strPath As String
 
         Try
@@ -363,6 +368,8 @@ Public Class frmCalcMonth
             ' Any failure returns 1, including a missing file. The list stays cleared if the
             ' failure happens after the Clear call.
             Return 1
+        Finally
+            If objReader IsNot Nothing Then objReader.Close()
         End Try
         Return 0
     End Function

@@ -34,6 +34,8 @@ Public Class frmCalcNoCode
             If MessageBox.Show("同一名のファイルがあります。削除後に実施しますか？", "削除確認", _
                                 MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 System.IO.File.Delete(strFn)
+            Else
+                Exit Sub
             End If
         End If
 
@@ -126,10 +128,11 @@ Public Class frmCalcNoCode
 
             intRtn = Set_Data(strWSQL)
         Catch ex As Exception
-            ' Errors here go only to the debug output, and the user sees no message.
+            intRtn = -1
             Debug.Print(ex.Message)
         End Try
         Cursor.Current = Cursors.Default
+        If intRtn <> 0 Then MessageBox.Show("集計に失敗しました。", "エラー発生", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
     End Sub
     Private Sub frmCalcNoCode_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim intRtn As Integer, intLoop As Integer
@@ -175,6 +178,7 @@ Public Class frmCalcNoCode
             End With
             '
             ret = Execute_QueryNpgSQL(strWWSQL, 1)
+            If ret <> 0 Then Exit Try
             '
             If NpgsqlDataRdr IsNot Nothing AndAlso NpgsqlDataRdr.HasRows Then
                 ' Starts at -1 so the first Rows.Add lands at index 0. Row indexes match intCount
@@ -203,6 +207,7 @@ Public Class frmCalcNoCode
             ret = 0
 
         Catch ex As Exception
+            dgvData.Visible = True
             ret = -1
             Debug.Print(ex.Message)
         End Try
@@ -259,22 +264,23 @@ Public Class frmCalcNoCode
         Dim ret As Integer
         Try
             strFile = Get_AppPath2() & "\icd.dat"
-            Dim reader As New Microsoft.VisualBasic.FileIO.TextFieldParser( _
+            Using reader As New Microsoft.VisualBasic.FileIO.TextFieldParser( _
             strFile, System.Text.Encoding.GetEncoding("Shift_JIS"))
 
-            ' 区切り文字をカンマに設定
-            reader.TextFieldType = FileIO.FieldType.Delimited
-            reader.SetDelimiters(",")
-            cmbICD10.Items.Clear()
-            Do Until reader.EndOfData
-                '1行読み込む
-                strSplit = reader.ReadFields()
-                ' Each icd.dat line needs at least two fields. A shorter line throws, returns 1
-                ' and leaves the list partly filled. Items keep the "code-name" form that cmdStart
-                ' splits on "-".
-                cmbICD10.Items.Add(strSplit(0) & "-" & strSplit(1))
-                Application.DoEvents()
-            Loop
+                ' 区切り文字をカンマに設定
+                reader.TextFieldType = FileIO.FieldType.Delimited
+                reader.SetDelimiters(",")
+                cmbICD10.Items.Clear()
+                Do Until reader.EndOfData
+                    '1行読み込む
+                    strSplit = reader.ReadFields()
+                    ' Each icd.dat line needs at least two fields. A shorter line throws, returns 1
+                    ' and leaves the list partly filled. Items keep the "code-name" form that cmdStart
+                    ' splits on "-".
+                    cmbICD10.Items.Add(strSplit(0) & "-" & strSplit(1))
+                    Application.DoEvents()
+                Loop
+            End Using
 
         Catch ex As Exception
             ret = 1

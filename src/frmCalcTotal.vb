@@ -30,8 +30,7 @@ Public Class frmCalcTotal
 
 
         If System.IO.File.Exists(strFileName) Then
-            ' If the user answers No, the existing file is left in place and the export still goes
-            ' to the same path.
+            ' 削除しない場合は出力しない
             If MessageBox.Show("同一名のファイルがあります。削除後に実施しますか？", _
                                "削除確認", _
                                MessageBoxButtons.YesNo, _
@@ -39,6 +38,8 @@ Public Class frmCalcTotal
             = Windows.Forms.DialogResult.Yes Then
 
                 System.IO.File.Delete(strFileName)
+            Else
+                Exit Sub
             End If
         End If
 
@@ -147,9 +148,11 @@ Public Class frmCalcTotal
             intRtn = Set_Data(strWWSQL)
 
         Catch ex As Exception
+            intRtn = -1
             Debug.Print(ex.Message)
         End Try
         Cursor.Current = Cursors.Default
+        If intRtn <> 0 Then MessageBox.Show("集計に失敗しました。", "エラー発生", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
     End Sub
 
 
@@ -205,9 +208,9 @@ Public Class frmCalcTotal
 
 
             Set_Data = Execute_QueryNpgSQL(strWWSQL, 1)
+            If Set_Data <> 0 Then Exit Try
 
-            ' A missing reader or an empty result leaves the grid empty and the function still
-            ' returns 0.
+            ' An empty result leaves the grid empty and the function still returns 0.
             If Not (NpgsqlDataRdr Is Nothing OrElse Not NpgsqlDataRdr.HasRows) Then
 
                 ' The index starts at -1 so that the increment before each Rows.Add makes it point
@@ -316,23 +319,24 @@ Public Class frmCalcTotal
         Dim strCode As String = ""
         Try
             strFilePath = Get_AppPath2() & "\icd.dat"
-            Dim tfp As New Microsoft.VisualBasic.FileIO.TextFieldParser _
+            Using tfp As New Microsoft.VisualBasic.FileIO.TextFieldParser _
              (strFilePath, System.Text.Encoding.GetEncoding("Shift_JIS"))
 
-            tfp.TextFieldType = FileIO.FieldType.Delimited
-            tfp.SetDelimiters(",")
+                tfp.TextFieldType = FileIO.FieldType.Delimited
+                tfp.SetDelimiters(",")
 
-            ' This also removes the blank entry the designer put in the list.
-            cmbICD10.Items.Clear()
-            Do Until tfp.EndOfData = True
-                ' Each line needs at least two fields. A shorter line throws, the function returns
-                ' 1, and the items added so far stay in the list.
-                TxtFld = tfp.ReadFields()
+                ' This also removes the blank entry the designer put in the list.
+                cmbICD10.Items.Clear()
+                Do Until tfp.EndOfData = True
+                    ' Each line needs at least two fields. A shorter line throws, the function returns
+                    ' 1, and the items added so far stay in the list.
+                    TxtFld = tfp.ReadFields()
 
-                ' Uses the same code-name form that cmdStart_Click splits on the hyphen.
-                cmbICD10.Items.Add(TxtFld(0) & "-" & TxtFld(1))
-                Application.DoEvents()
-            Loop
+                    ' Uses the same code-name form that cmdStart_Click splits on the hyphen.
+                    cmbICD10.Items.Add(TxtFld(0) & "-" & TxtFld(1))
+                    Application.DoEvents()
+                Loop
+            End Using
 
         Catch ex As Exception   'エラー
             Return 1

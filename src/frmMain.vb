@@ -86,7 +86,7 @@ Public Class frmMain
 
 
         Catch ex As Exception
-            If ex.Message.IndexOf("接続の確立に失敗") > 0 Then
+            If ex.Message.IndexOf("接続の確立に失敗") >= 0 Then
                 MessageBox.Show("ORCAに接続できません。", "ORCA接続エラー", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 basNpgsql.NpgsqlConnOpen = False
             Else

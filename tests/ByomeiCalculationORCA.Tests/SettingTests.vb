@@ -25,6 +25,12 @@ Public Class SettingTests
         strORCAIPAddress = "" : strORCAPort = "" : strORCADBName = "" : strORCAUser = "" : strORCAPassword = ""
         Assert.Equal(0, Get_Sys_ORCA2())
         Assert.Equal({"orca-server", "5433", "orca2", "user1", "pass=1"}, {strORCAIPAddress, strORCAPort, strORCADBName, strORCAUser, strORCAPassword})
+
+        ' Option セクションの値は Get_Sys が読む
+        WritePrivateProfileString("Option", "Program1", "orca.exe", Get_IniFile())
+        WritePrivateProfileString("Option", "SleepTime", "30", Get_IniFile())
+        Assert.Equal(0, Get_Sys())
+        Assert.Equal({"orca.exe", "30"}, {strProgram1, strSleepTime})
     End Sub
 
     <Fact>

@@ -93,21 +93,36 @@ Public Class TallyTests
     End Sub
 
     <Fact>
-    Public Sub EmptyResult_LeavesEmptyGrid_AndTheNextTallyStillWorks()
+    Public Sub EmptyResult_LeavesEmptyGrid_AndTheNextTallyStillWorks_AFailedQueryIsReported()
         Prepare()
         Dim frm As New frmCalcDay
         Set_Range(frm, #1/1/2025#, #1/1/2025#)
-        frm.cmdStart.PerformClick()
+        Using dw As New DialogWatcher
+            frm.cmdStart.PerformClick()
+            Assert.Empty(dw.Messages)
+        End Using
         Assert.Equal(0, frm.dgvData.Rows.Count)
 
         frm.txtDay1.Value = #3/1/2026#
         frm.cmdStart.PerformClick()
         Assert.Equal(4, frm.dgvData.Rows.Count)
         frm.Close()
+
+        ' ORCA との接続が切れていれば、どの集計画面も失敗を知らせる
+        NpgsqlConn.Close()
+        For Each frmTally As Form In {New frmCalcTotal, New frmCalcDay, New frmCalcMonth, New frmCalcNoCode}
+            Set_Range(frmTally, #3/1/2026#, #3/31/2026#)
+            Using dw As New DialogWatcher
+                Click(frmTally, "cmdStart")
+                Assert.Equal({"集計に失敗しました。"}, dw.Messages)
+            End Using
+            frmTally.Close()
+        Next
+        NpgsqlConn.Open()
     End Sub
 
     <Fact>
-    Public Sub CsvOutput_RefusesEmptyGrid_WritesTheGridAsShown_ReportsFailure()
+    Public Sub CsvOutput_RefusesEmptyGrid_WritesTheGridAsShown_ReportsFailure_KeepsAnExistingFileUnlessDeleted()
         Prepare()
         Dim frm As New frmCalcNoCode
         Set_Range(frm, #3/1/2026#, #3/31/2026#)
@@ -131,5 +146,19 @@ Public Class TallyTests
 
         Assert.NotEqual(0, DGV2CSV(frm.dgvData, IO.Path.Combine(strFile, "no", "such.csv")))
         frm.Close()
+
+        ' 同じ名前のファイルを削除しなければ、どの集計画面も出力しない
+        strFile = IO.Path.Combine(IO.Path.GetTempPath(), "byomei_keep.csv")
+        For Each frmTally As Form In {New frmCalcTotal, New frmCalcDay, New frmCalcMonth, New frmCalcNoCode}
+            Set_Range(frmTally, #3/1/2026#, #3/31/2026#)
+            Click(frmTally, "cmdStart")
+            IO.File.WriteAllText(strFile, "keep")
+            Using dw As New DialogWatcher(Sub(dlg) Save_As(dlg, strFile))
+                Click(frmTally, "cmdOut")
+                Assert.Equal({"同一名のファイルがあります。削除後に実施しますか？"}, dw.Messages)
+            End Using
+            Assert.Equal("keep", IO.File.ReadAllText(strFile))
+            frmTally.Close()
+        Next
     End Sub
 End Class

@@ -74,6 +74,17 @@ Friend Module TestHelper
         CType(frm.Controls.Find("txtDay2", True)(0), DateTimePicker).Value = dtTo
     End Sub
 
+    ' 画面のボタンを押す
+    Friend Sub Click(ByVal frm As Form, ByVal strButton As String)
+        CType(frm.Controls.Find(strButton, True)(0), Button).PerformClick()
+    End Sub
+
+    ' 保存先の指定ダイアログにファイル名を入れて保存を押す
+    Friend Sub Save_As(ByVal dlg As Form, ByVal strFile As String)
+        dlg.Controls.OfType(Of ComboBox).First(Function(cmb) cmb.Text.EndsWith(".csv")).Text = strFile
+        CType(dlg.AcceptButton, Button).PerformClick()
+    End Sub
+
     ' グリッドの各行を "|" でつないだ文字列にする
     Friend Function Grid_Rows(ByVal dgv As DataGridView) As List(Of String)
         Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(row) String.Join("|", row.Cells.Cast(Of DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))).ToList()

@@ -64,9 +64,9 @@ Public Class frmCalcNoCode
         intRtn = DGV2EXCEL(XlsReportCtrl1, dgvData, Get_AppPath2() & "\未コード化病名集計.xls", "未コード化病名集計", 59)
     End Sub
     Private Sub cmdStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdStart.Click
-        Dim intRtn As Integer, intCount As Integer, intstrICD10 As Integer
+        Dim intRtn As Integer, intCount As Integer, intICD10 As Integer
         Dim strWHERE As String, strFROM As String, strGROUPBY As String
-        Dim strArr0() As String, strArr1() As String
+        Dim strKa() As String, strICD10() As String
         Dim strWSQL As String, strSelOrder As String
         Dim strDay1 As String, strDay2 As String
         '
@@ -106,15 +106,15 @@ Public Class frmCalcNoCode
             If cmbKa.Text.Length > 0 Then
                 ' Entries are built as "code-name" in Load, so the part before the first "-" is
                 ' the department code.
-                strArr0 = cmbKa.Text.Split("-"c)
-                strWHERE = strWHERE & " AND tbl_ptbyomei.sryka='" & strArr0(0).Replace("'", "''") & "'"
+                strKa = cmbKa.Text.Split("-"c)
+                strWHERE = strWHERE & " AND tbl_ptbyomei.sryka='" & strKa(0).Replace("'", "''") & "'"
             End If
             If cmbICD10.Text.Length > 0 Then
-                strArr1 = cmbICD10.Text.Split("-"c)
-                intstrICD10 = strArr1(0).Length
+                strICD10 = cmbICD10.Text.Split("-"c)
+                intICD10 = strICD10(0).Length
                 ' Prefix match on the typed code's length. For example, "J45-..." gives
                 ' substr(icd10_1,1,3)='J45'.
-                strWHERE = strWHERE & " AND substr(tbl_byomei.icd10_1,1," & intstrICD10.ToString & ") ='" & strArr1(0).Replace("'", "''") & "'"
+                strWHERE = strWHERE & " AND substr(tbl_byomei.icd10_1,1," & intICD10.ToString & ") ='" & strICD10(0).Replace("'", "''") & "'"
             End If
             If optSort1.Checked Then
                 strSelOrder = " ORDER BY tbl_byomei.byomeikana"
@@ -261,7 +261,6 @@ Public Class frmCalcNoCode
     Private Function Set_icd10() As Integer
         Dim buf As String = "", strFile As String
         Dim strSplit() As String
-        Dim ret As Integer
         Try
             strFile = Get_AppPath2() & "\icd.dat"
             Using reader As New Microsoft.VisualBasic.FileIO.TextFieldParser( _
@@ -283,10 +282,8 @@ Public Class frmCalcNoCode
             End Using
 
         Catch ex As Exception
-            ret = 1
-            Return ret
+            Return 1
         End Try
-        ret = 0
-        Return ret
+        Return 0
     End Function
 End Class

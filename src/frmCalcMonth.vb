@@ -65,7 +65,7 @@ Public Class frmCalcMonth
         Dim strCntStart As String
         Dim strCntEnd As String
         Dim intMonthCnt As Integer = 0
-        Dim intWhere As Integer
+        Dim intMonth As Integer
         strDay1 = ""
         strDay2 = ""
 
@@ -121,9 +121,9 @@ Public Class frmCalcMonth
             End If
 
             'daylist作成
-            For intWhere = 1 To intMonthCnt
+            For intMonth = 1 To intMonthCnt
 
-                dtWork2 = txtDay1.Value.AddMonths(intWhere - 1)
+                dtWork2 = txtDay1.Value.AddMonths(intMonth - 1)
                 strCntEnd = dtWork2.ToString("yyyy/MM/01")
 
                 strDay1 = strCntEnd.Replace("/", "")
@@ -132,7 +132,7 @@ Public Class frmCalcMonth
                 ' Each month becomes its own conditional count, aliased A1..An. Set_Data reads
                 ' these back by the same "A" & n names, so the alias pattern must stay in step
                 ' with it.
-                strWork1 = "sum(case when sryymd>='" & strDay1 & "' AND sryymd<='" & strDay2 & "' then 1 else 0 end) as A" & intWhere.ToString
+                strWork1 = "sum(case when sryymd>='" & strDay1 & "' AND sryymd<='" & strDay2 & "' then 1 else 0 end) as A" & intMonth.ToString
                 strSQL0 = strSQL0 & "," & strWork1
             Next
 
@@ -179,7 +179,7 @@ Public Class frmCalcMonth
         Dim strDay1 As String
         Dim strDay2 As String
         Dim intMonthCnt As Integer = 0
-        Dim intWhere As Integer = 0
+        Dim intMonth As Integer = 0
         Dim strWork As String = ""
         Dim strFld As String
         Try
@@ -209,16 +209,16 @@ Public Class frmCalcMonth
                         .Rows(intDgvCnt).Cells(0).Value = NpgsqlDataRdr("byomeicd").ToString.Trim
                         .Rows(intDgvCnt).Cells(1).Value = NpgsqlDataRdr("byomei").ToString.Trim
                         .Rows(intDgvCnt).Cells(2).Value = NpgsqlDataRdr("byo_count").ToString.Trim
-                        For intWhere = 1 To intMonthCnt
-                            strFld = "A" & intWhere.ToString
-                            .Rows(intDgvCnt).Cells(2 + intWhere).Value = NpgsqlDataRdr(strFld).ToString.Trim
+                        For intMonth = 1 To intMonthCnt
+                            strFld = "A" & intMonth.ToString
+                            .Rows(intDgvCnt).Cells(2 + intMonth).Value = NpgsqlDataRdr(strFld).ToString.Trim
                         Next
-                        ' After the loop, intWhere is intMonthCnt + 1, so the ICD10 column falls
+                        ' After the loop, intMonth is intMonthCnt + 1, so the ICD10 column falls
                         ' right after the last month and kana comes after that. This must match
                         ' the column layout in Set_Grid.
-                        .Rows(intDgvCnt).Cells(2 + intWhere).Value = NpgsqlDataRdr("icd10_1").ToString.Trim
-                        intWhere = intWhere + 1
-                        .Rows(intDgvCnt).Cells(2 + intWhere).Value = NpgsqlDataRdr("byomeikana").ToString.Trim
+                        .Rows(intDgvCnt).Cells(2 + intMonth).Value = NpgsqlDataRdr("icd10_1").ToString.Trim
+                        intMonth = intMonth + 1
+                        .Rows(intDgvCnt).Cells(2 + intMonth).Value = NpgsqlDataRdr("byomeikana").ToString.Trim
 
                         intRet = intRet + 1
                         '終了判定処理

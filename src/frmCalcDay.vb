@@ -58,7 +58,7 @@ Public Class frmCalcDay
         Dim strSQL As String
         Dim strTable As String
         Dim strTable2 As String
-        Dim strTable3 As String
+        Dim strGroupBy As String
         Dim strWhere As String
         Dim strOrder As String
         Dim strDay1 As String
@@ -71,7 +71,7 @@ Public Class frmCalcDay
 
         strSQL = "SELECT tbl_byomei.byomeicd, tbl_byomei.byomei, tbl_byomei.byomeikana,tbl_byomei.icd10_1, Count(tbl_ptbyomei.sryymd) AS byo_count"
         strTable = " FROM tbl_ptbyomei INNER JOIN tbl_byomei ON tbl_ptbyomei.khnbyomeicd = tbl_byomei.byomeicd"
-        strTable3 = " GROUP BY tbl_byomei.byomeicd, tbl_byomei.byomei, tbl_byomei.byomeikana,tbl_byomei.icd10_1"
+        strGroupBy = " GROUP BY tbl_byomei.byomeicd, tbl_byomei.byomei, tbl_byomei.byomeikana,tbl_byomei.icd10_1"
         strOrder = ""
         intCount1 = 0
         strDay1 = ""
@@ -135,7 +135,7 @@ Public Class frmCalcDay
                 strDay3 = "sum(case when sryymd='" + strDay2 + intCount2.ToString("00") + "' then 1 else 0 end) as A" + intCount2.ToString
                 strSQL = strSQL + "," + strDay3
             Next
-            strSQL = strSQL + strTable + strWhere + strTable3 + strOrder
+            strSQL = strSQL + strTable + strWhere + strGroupBy + strOrder
 
             intRtn = Set_Data(strSQL)
         Catch ex As Exception
@@ -177,7 +177,6 @@ Public Class frmCalcDay
         Dim strDay1 As String = ""
         Dim strDay2 As String
         Dim strDay3 As String
-        Dim dgvGRID As System.Windows.Forms.DataGridView
         Dim strField As String
 
         Try
@@ -187,7 +186,7 @@ Public Class frmCalcDay
             If intRtn <> 0 Then Exit Try
 
             ' No rows is not an error: the grid keeps its headers and the function returns 0.
-            If NpgsqlDataRdr Is Nothing OrElse NpgsqlDataRdr.HasRows = 0 Then
+            If NpgsqlDataRdr Is Nothing OrElse Not NpgsqlDataRdr.HasRows Then
                 GoTo SUB_EXIT
             End If
 
@@ -200,29 +199,27 @@ Public Class frmCalcDay
 
             intRow = -1
             intCount = 0
-            dgvGRID = dgvData
-            dgvGRID.Visible = False
+            dgvData.Visible = False
 
             Do While NpgsqlDataRdr.Read
                 intRow = intRow + 1
-                dgvGRID.Rows.Add()
-                dgvGRID.Rows(intRow).Cells(0).Value = NpgsqlDataRdr("byomeicd").ToString.Trim
-                dgvGRID.Rows(intRow).Cells(1).Value = NpgsqlDataRdr("byomei").ToString.Trim
-                dgvGRID.Rows(intRow).Cells(2).Value = NpgsqlDataRdr("byo_count").ToString.Trim
+                dgvData.Rows.Add()
+                dgvData.Rows(intRow).Cells(0).Value = NpgsqlDataRdr("byomeicd").ToString.Trim
+                dgvData.Rows(intRow).Cells(1).Value = NpgsqlDataRdr("byomei").ToString.Trim
+                dgvData.Rows(intRow).Cells(2).Value = NpgsqlDataRdr("byo_count").ToString.Trim
                 For intCount2 = 1 To intCount3
                     strField = "A" + intCount2.ToString
-                    dgvGRID.Rows(intRow).Cells(2 + intCount2).Value = NpgsqlDataRdr(strField).ToString.Trim
+                    dgvData.Rows(intRow).Cells(2 + intCount2).Value = NpgsqlDataRdr(strField).ToString.Trim
                 Next
                 ' After the For loop, intCount2 equals intCount3 + 1. So icd10 lands in column n+3
                 ' and kana in column n+4, the same positions Set_Grid gave them.
-                dgvGRID.Rows(intRow).Cells(2 + intCount2).Value = NpgsqlDataRdr("icd10_1").ToString.Trim
+                dgvData.Rows(intRow).Cells(2 + intCount2).Value = NpgsqlDataRdr("icd10_1").ToString.Trim
                 intCount2 = intCount2 + 1
-                dgvGRID.Rows(intRow).Cells(2 + intCount2).Value = NpgsqlDataRdr("byomeikana").ToString.Trim
+                dgvData.Rows(intRow).Cells(2 + intCount2).Value = NpgsqlDataRdr("byomeikana").ToString.Trim
                 intCount = intCount + 1
                 Application.DoEvents()
             Loop
-            dgvGRID.Visible = True
-            dgvGRID = Nothing
+            dgvData.Visible = True
 
             NpgsqlDataRdr.Close()
 

@@ -78,7 +78,7 @@ Public Class frmCalcTotal
     End Sub
 
     Private Sub cmdStart_Click(sender As Object, e As EventArgs) Handles cmdStart.Click
-        Dim intRtn As Integer, lngCunt As Integer, lngGainyu As Integer
+        Dim intRtn As Integer, lngCount As Integer, lngGainyu As Integer
         Dim strHenkan As String()
         Dim strCode As String()
 
@@ -126,8 +126,8 @@ Public Class frmCalcTotal
                 strCode = cmbICD10.Text.Split("-"c)
                 ' This is a prefix match on the typed code's length. For example, "A1" gives
                 ' substr(icd10_1,1,2)='A1'.
-                lngCunt = strCode(0).Length
-                strWWSQL_Where = strWWSQL_Where & " AND substr(tbl_byomei.icd10_1,1," & lngCunt.ToString & ") ='" & strCode(0).Replace("'", "''") & "'"
+                lngCount = strCode(0).Length
+                strWWSQL_Where = strWWSQL_Where & " AND substr(tbl_byomei.icd10_1,1," & lngCount.ToString & ") ='" & strCode(0).Replace("'", "''") & "'"
             End If
 
             If optSort1.Checked = True Then
@@ -162,7 +162,7 @@ Public Class frmCalcTotal
         Me.Icon = frmMain.Icon
 
         txtDay1.Value = CDate(DateTime.Now.ToString("yyyy/MM/01"))
-        txtDay2.Value = CDate(Get_GetumatuDay(CStr(txtDay1.Value)))
+        txtDay2.Value = CDate(Get_GetumatuDay(txtDay1.Value))
 
         '診療科をセット
         If intORCAKaCount > 0 Then
@@ -186,7 +186,7 @@ Public Class frmCalcTotal
 
     Private Function Set_Data(ByVal strWWSQL As String) As Integer
         Dim lngRec As Integer = 0
-        Dim lngCunt As Integer = 0
+        Dim lngCount As Integer = 0
         Dim lngList As Integer = 0
 
         Dim strCode As String = ""
@@ -199,9 +199,9 @@ Public Class frmCalcTotal
                     ' VB evaluates the For bound once, so this loop runs once per row that existed
                     ' at the start, and each pass removes whatever row is at index 0 at that
                     ' moment.
-                    For lngCunt = 1 To .Rows.Count
+                    For lngCount = 1 To .Rows.Count
                         .Rows.RemoveAt(0)
-                    Next lngCunt
+                    Next lngCount
                 End If
                 .Visible = True
             End With
@@ -258,7 +258,7 @@ Public Class frmCalcTotal
     End Function
     Private Function Set_Grid() As Integer
         Dim strCode As String = ""
-        Dim lngCunt As Integer
+        Dim lngCount As Integer
         Dim intLine As Integer
 
         Set_Grid = -1

@@ -34,7 +34,6 @@ Module basByomei_Calculation_ORCA
 	End Function
 
 	Public Function Put_Sys() As Integer
-		Dim iRet As Integer
 		Dim sIniPath As String
 
         Put_Sys = 0

@@ -57,14 +57,12 @@ Public Class frmCalcDay
         Dim strICD10() As String
         Dim strSQL As String
         Dim strTable As String
-        Dim strTable2 As String
         Dim strGroupBy As String
         Dim strWhere As String
         Dim strOrder As String
         Dim strDay1 As String
         Dim intCount1 As Integer
         Dim intCount2 As Integer
-        Dim intCount3 As Integer
         Dim strDay2 As String
         Dim strDay3 As String
         Dim strDay4 As String
@@ -174,7 +172,6 @@ Public Class frmCalcDay
         Dim intCount As Integer = 0
         Dim intCount2 As Integer = 0
         Dim intCount3 As Integer = 0
-        Dim strDay1 As String = ""
         Dim strDay2 As String
         Dim strDay3 As String
         Dim strField As String
@@ -313,7 +310,6 @@ SUB_EXIT:
     Private Function Set_icd10() As Integer
         Dim strFILENAME As String = ""
         Dim txtReader As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
-        Dim strICD10 As String
         Dim strDATA() As String
 
         Try

@@ -180,7 +180,6 @@ Public Class frmCalcMonth
         Dim strDay2 As String
         Dim intMonthCnt As Integer = 0
         Dim intMonth As Integer = 0
-        Dim strWork As String = ""
         Dim strFld As String
         Try
             Cursor.Current = Cursors.WaitCursor
@@ -332,7 +331,6 @@ Public Class frmCalcMonth
     Private Function Set_icd10() As Integer
 
         Dim data() As String
-        Dim strWork As String = ""
 
         Dim objReader As Microsoft.VisualBasic.FileIO.TextFieldParser = Nothing
         Dim strPath As String

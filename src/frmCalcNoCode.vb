@@ -159,7 +159,6 @@ Public Class frmCalcNoCode
         Dim intCount As Integer = 0, intCount2 As Integer = 0
         Dim intLoop As Integer = 0
 
-        Dim strWork As String = ""
 
         Try
             Cursor.Current = Cursors.WaitCursor
@@ -218,8 +217,7 @@ Public Class frmCalcNoCode
     End Function
     Private Function Set_Grid() As Integer
         Dim ret As Integer = -1
-        Dim intCount As Integer, intCount2 As Integer
-        Dim strWork As String = ""
+        Dim intCount As Integer
 
         Try
             Cursor.Current = Cursors.WaitCursor
@@ -259,7 +257,7 @@ Public Class frmCalcNoCode
         Return ret
     End Function
     Private Function Set_icd10() As Integer
-        Dim buf As String = "", strFile As String
+        Dim strFile As String
         Dim strSplit() As String
         Try
             strFile = Get_AppPath2() & "\icd.dat"

@@ -189,7 +189,6 @@ Public Class frmCalcTotal
         Dim lngCount As Integer = 0
         Dim lngList As Integer = 0
 
-        Dim strCode As String = ""
         Set_Data = -1
         Try
             Cursor.Current = Cursors.WaitCursor
@@ -257,8 +256,6 @@ Public Class frmCalcTotal
 
     End Function
     Private Function Set_Grid() As Integer
-        Dim strCode As String = ""
-        Dim lngCount As Integer
         Dim intLine As Integer
 
         Set_Grid = -1
@@ -316,7 +313,6 @@ Public Class frmCalcTotal
 
         Dim TxtFld As String()
         Dim strFilePath As String
-        Dim strCode As String = ""
         Try
             strFilePath = Get_AppPath2() & "\icd.dat"
             Using tfp As New Microsoft.VisualBasic.FileIO.TextFieldParser _

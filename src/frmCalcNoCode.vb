@@ -4,7 +4,6 @@ Imports VB = Microsoft.VisualBasic
 Imports System.Text
 Imports Npgsql
 Public Class frmCalcNoCode
-    Dim intWpattern As Integer
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
         'フォームのインスタンスを破棄する
         Me.Close()

@@ -1,7 +1,6 @@
 Public Class frmCalcTotal
     'コード毎に集計
 
-    Dim intWpattern As Integer
     Private Sub cmdClose_Click(sender As Object, e As EventArgs) Handles cmdClose.Click
         '閉じる
         Me.Close()
